@@ -12,6 +12,7 @@ Module MainModule
 	Public pptStr As String
 	Public _converter As New SlideExporter
 	Public maxWidth, maxHeight As Short
+    <STAThread()>
     Sub Main()
 
         Dim j As Short
