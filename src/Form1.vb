@@ -47,7 +47,7 @@ Friend Class Form1
 		FileSystemObject.Close()
 	End Sub
 	Private Sub TimerForm_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerForm.Tick
-		If _converter.setProgressBounds < 1 Then
+		If _converter.setProgressBounds Then
 			ProgressBar1.Minimum = 1
 			ProgressBar1.Maximum = _converter.m_count
 			_converter.setProgressBounds = False

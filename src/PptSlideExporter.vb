@@ -16,7 +16,7 @@ Friend Class PptSlideExporter
     Public notesOutFilename As String
     Public continueProcess As Boolean
 
-    Dim scale As Integer
+    Dim scale As Double
     Dim absMaxWidth As Integer
     Dim absMaxHeight As Integer
     Dim upscaleLimit As Double
@@ -118,6 +118,7 @@ Friend Class PptSlideExporter
         If pptversion < 9 Then imagesIndex = 1
 
         If pptversion < 8 Then
+            MSPPT.Quit()
             Form1.Hide()
             Form1.Form1_FormClosed(Nothing, New System.Windows.Forms.FormClosedEventArgs(CloseReason.FormOwnerClosing))
             passData(-2)

@@ -73,7 +73,7 @@ Friend Class SlideExporter
     ''' SaveSlideImages may lower it when a cap is hit, and because it is an Integer the lowered
     ''' value is rounded, e.g. 4 * 2304 / 2880 = 3.2 becomes 3.
     ''' </summary>
-    Private scale As Integer
+    Private scale As Double
     Private absMaxWidth As Integer
     Private absMaxHeight As Integer
     ''' <summary>
@@ -205,6 +205,7 @@ Friend Class SlideExporter
                 imagesIndex = 1
             End If
             If ver < 8 Then
+                PowerPointApp.Quit()
                 closeMsg = New FormClosedEventArgs(CloseReason.FormOwnerClosing)
                 closeForm = True
                 passData(-2)
@@ -377,7 +378,7 @@ Exit1:
                 ' we are constrained by width
                 lHeight = scale * (lHeight / width2)
                 ' When scale pushes the width past absMaxWidth, scale is cut so that the width
-                ' lands on the cap, and the height then uses the reduced, rounded scale.
+                ' lands on the cap, and the height then uses the reduced scale.
                 If lHeight > absMaxWidth Then
                     ' the absMaxWidth constrains being smaller
                     scale = scale * absMaxWidth / lHeight
@@ -388,8 +389,8 @@ Exit1:
                 ' we are constrained by height
                 resizeOutput = scale * (resizeOutput / height2)
                 ' The height case works the same way; e.g. with scale 4, a 720x540 slide and a
-                ' 960x720 box, the height 4*720 = 2880 exceeds 2304, so scale becomes 3 and
-                ' the width becomes 3*960 = 2880.
+                ' 960x720 box, the height 4*720 = 2880 exceeds 2304, so scale becomes 3.2 and
+                ' the width becomes 3.2*960 = 3072.
                 If resizeOutput > absMaxHeight Then
                     ' the absMaxHeight constrains being smaller
                     scale = scale * absMaxHeight / resizeOutput
@@ -612,7 +613,7 @@ l1:
     ''' <summary>
     ''' Writes slideN.txt for each slide that has text. The file holds every paragraph of every
     ''' text-bearing shape in shape order, each followed by CRLF; slides with no text get no
-    ''' file, and FileMode.Create replaces an existing file of the same name.
+    ''' file, and an existing file of the same name is replaced.
     ''' </summary>
     Sub PassExtractedText()
         On Error GoTo l1
@@ -643,12 +644,10 @@ l1:
             If line Is Nothing = False Then
                 Dim path As String
                 path = savepath & "slide" & i & ".txt"
-                Dim fs As New FileStream(path, FileMode.Create)
                 ' The file is UTF-8 without a byte order mark, and its first line is the
                 ' literal text "UTF-8" ahead of the slide text.
                 Dim content As Byte() = New UTF8Encoding().GetBytes("UTF-8" & vbCrLf & line)
-                fs.Write(content, 0, content.Length)
-                fs.Close()
+                File.WriteAllBytes(path, content)
             End If
         Next
 

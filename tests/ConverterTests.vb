@@ -85,9 +85,9 @@ Public Class ConverterTests
     End Sub
 
     ' Build 6211 lowers the caps and the upscale limit; builds below 6211 start at scale 4, which
-    ' the height cap cuts to 3.2, kept as 3.
+    ' the height cap cuts to 3.2, so the width grows in step.
     <TestCase("6211", 3000, 3000, 936, 702)>
-    <TestCase("6000", 960, 720, 2880, 2304)>
+    <TestCase("6000", 960, 720, 3072, 2304)>
     Public Sub ExportSizeFollowsCapsAndScale(ByVal build As String, ByVal width As Short, ByVal height As Short, ByVal expectedWidth As Integer, ByVal expectedHeight As Integer)
         Environment.SetEnvironmentVariable("POWERPOINT_BUILD", build)
         Dim folder = Convert("x y Smallest", width, height)
