@@ -70,8 +70,7 @@ Friend Class SlideExporter
 
     ''' <summary>
     ''' Multiplier applied on top of the fit-to-box size, chosen from the version and build;
-    ''' SaveSlideImages may lower it when a cap is hit, and because it is an Integer the lowered
-    ''' value is rounded, e.g. 4 * 2304 / 2880 = 3.2 becomes 3.
+    ''' SaveSlideImages may lower it when a cap is hit, e.g. 4 * 2304 / 2880 = 3.2.
     ''' </summary>
     Private scale As Double
     Private absMaxWidth As Integer
