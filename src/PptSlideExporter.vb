@@ -231,7 +231,7 @@ exitrtn:
         Dim sldX As Short
         Dim xRatio As Double
         Dim yRatio As Double
-        Dim lowX As Double
+        Dim minRatio As Double
 
         ' Get titles first
         Form1.Label2.Text = "Exporting Slide titles"
@@ -254,11 +254,11 @@ exitrtn:
             If maxWidth > 0 And maxHeight > 0 Then
                 ' Each ratio is slide points per target pixel, kept at or above 1/upscaleLimit, so
                 ' the slide is never enlarged more than upscaleLimit times.
-                lowX = 1 / upscaleLimit 'default 0.25
+                minRatio = 1 / upscaleLimit 'default 0.25
                 xRatio = (sldX / maxWidth)
                 yRatio = (sldY / maxHeight)
-                If xRatio < lowX Then xRatio = lowX
-                If yRatio < lowX Then yRatio = lowX
+                If xRatio < minRatio Then xRatio = minRatio
+                If yRatio < minRatio Then yRatio = minRatio
                 ' The larger ratio marks the tighter side, so the image fits inside maxWidth x
                 ' maxHeight and keeps its proportions. For a 720x540 slide with 800x600 and scale
                 ' 1, both ratios are 0.9, giving 800x600. With scale 2 it gives 1600x1200.

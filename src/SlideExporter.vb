@@ -323,10 +323,10 @@ Exit1:
         On Error Resume Next
         Err.Clear()
         Dim i As Short
-        Dim resizeOutput As Short
-        Dim lHeight As Short
-        Dim ratio As Double
-        Dim width2, height2 As Double
+        Dim sldY As Short
+        Dim sldX As Short
+        Dim minRatio As Double
+        Dim xRatio, yRatio As Double
 
         label2Text = "Exporting Slide titles"
         PassExtractedTitle()
@@ -345,11 +345,11 @@ Exit1:
             Exit Sub
         End If
 
-        ' lHeight receives the slide width and resizeOutput the slide height, both in points;
+        ' sldX receives the slide width and sldY the slide height, both in points;
         ' they become the export width and height.
         With PowerPointApp.ActivePresentation.PageSetup
-            resizeOutput = .SlideHeight
-            lHeight = .SlideWidth
+            sldY = .SlideHeight
+            sldX = .SlideWidth
         End With
 
         ' Without a positive box in both directions, the slide's point size is used as the
@@ -358,44 +358,44 @@ Exit1:
             ' determine the scale to set slides to fit the 
             ' requested maximum width or height
             ' first remove the maximum scale limit as a constraint
-            ratio = 1 / upscaleLimit
-            ' width2 and height2 are slide-to-box ratios, floored at 1/upscaleLimit to cap
+            minRatio = 1 / upscaleLimit
+            ' xRatio and yRatio are slide-to-box ratios, floored at 1/upscaleLimit to cap
             ' enlargement; e.g. a 720x540 slide in a 3072x2304 box gives 0.234 each, which is
             ' raised to 0.25 with limit 4, so the slide grows at most 4 times before scale is
             ' applied.
-            width2 = lHeight / maxWidth
-            height2 = resizeOutput / maxHeight
-            If width2 < ratio Then
-                width2 = ratio
+            xRatio = sldX / maxWidth
+            yRatio = sldY / maxHeight
+            If xRatio < minRatio Then
+                xRatio = minRatio
             End If
-            If height2 < ratio Then
-                height2 = ratio
+            If yRatio < minRatio Then
+                yRatio = minRatio
             End If
             ' The larger ratio marks the tighter side; e.g. a 720x540 slide in an 800x800 box
             ' gives 0.9 against 0.675, so width governs and the result is 800 by 600.
-            If width2 > height2 Then
+            If xRatio > yRatio Then
                 ' we are constrained by width
-                lHeight = scale * (lHeight / width2)
+                sldX = scale * (sldX / xRatio)
                 ' When scale pushes the width past absMaxWidth, scale is cut so that the width
                 ' lands on the cap, and the height then uses the reduced scale.
-                If lHeight > absMaxWidth Then
+                If sldX > absMaxWidth Then
                     ' the absMaxWidth constrains being smaller
-                    scale = scale * absMaxWidth / lHeight
-                    lHeight = absMaxWidth ' 3072
+                    scale = scale * absMaxWidth / sldX
+                    sldX = absMaxWidth ' 3072
                 End If
-                resizeOutput = scale * (resizeOutput / width2)
+                sldY = scale * (sldY / xRatio)
             Else
                 ' we are constrained by height
-                resizeOutput = scale * (resizeOutput / height2)
+                sldY = scale * (sldY / yRatio)
                 ' The height case works the same way; e.g. with scale 4, a 720x540 slide and a
                 ' 960x720 box, the height 4*720 = 2880 exceeds 2304, so scale becomes 3.2 and
                 ' the width becomes 3.2*960 = 3072.
-                If resizeOutput > absMaxHeight Then
+                If sldY > absMaxHeight Then
                     ' the absMaxHeight constrains being smaller
-                    scale = scale * absMaxHeight / resizeOutput
-                    resizeOutput = absMaxHeight ' 2304
+                    scale = scale * absMaxHeight / sldY
+                    sldY = absMaxHeight ' 2304
                 End If
-                lHeight = scale * (lHeight / height2)
+                sldX = scale * (sldX / yRatio)
             End If
 
         End If
@@ -415,7 +415,7 @@ Exit1:
             If imagesIndex = 1 Or imagesIndex = 2 Then ' jpg
                 label2Text = "Exporting Slide" & i & ".jpg"
                 With PowerPointApp.ActivePresentation.Slides(i)
-                    .Export(savepath & "/SLIDE" & i & ".jpg", "jpg", lHeight, resizeOutput)
+                    .Export(savepath & "/SLIDE" & i & ".jpg", "jpg", sldX, sldY)
                     If Err.Number Then
                         MsgBox("1. " & Err.Description, MsgBoxStyle.Critical)
                         continueProcess = False
@@ -425,7 +425,7 @@ Exit1:
                 If imagesIndex = 2 Then  'png
                     label2Text = "Exporting Slide" & i & ".png"
                     With PowerPointApp.ActivePresentation.Slides(i)
-                        .Export(savepath & "SLIDE" & i & ".png", "png", lHeight, resizeOutput)
+                        .Export(savepath & "SLIDE" & i & ".png", "png", sldX, sldY)
                         If Err.Number Then
                             MsgBox("2. " & Err.Description, MsgBoxStyle.Critical)
                             continueProcess = False
@@ -445,7 +445,7 @@ Exit1:
 
                 label2Text = "Exporting Slide Background" & i & ".png"
                 With PowerPointApp.ActivePresentation.Slides(i)
-                    .Export(savepath & "SLIDEBG" & i & ".PNG", "PNG", lHeight, resizeOutput)
+                    .Export(savepath & "SLIDEBG" & i & ".PNG", "PNG", sldX, sldY)
                     If Err.Number Then
                         MsgBox("3. " & Err.Description, MsgBoxStyle.Critical)
                         continueProcess = False
@@ -454,7 +454,7 @@ Exit1:
                 End With
                 label2Text = "Exporting Slide Background" & i & ".jpg"
                 With PowerPointApp.ActivePresentation.Slides(i)
-                    .Export(savepath & "SLIDEBG" & i & ".JPG", "JPG", lHeight, resizeOutput)
+                    .Export(savepath & "SLIDEBG" & i & ".JPG", "JPG", sldX, sldY)
                     If Err.Number Then
                         MsgBox("4. " & Err.Description, MsgBoxStyle.Critical)
                         continueProcess = False
