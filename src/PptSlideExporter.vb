@@ -32,7 +32,7 @@ Friend Class PptSlideExporter
 
         Dim build As Short
         Dim buildNo As String
-        Dim vpos As Short
+        Dim spacePos As Short
         Dim vLen As Short
         Dim pptversion As Short
         Dim verStr As String
@@ -57,11 +57,11 @@ Friend Class PptSlideExporter
         SplitString = " "
         ' The quality name is the text after the second space of resType. For "a b Quality" that
         ' is "Quality". With fewer than two spaces it stays "Smallest".
-        vpos = InStr(1, resType, SplitString, CompareMethod.Text)
-        If vpos > 0 Then
-            vpos = InStr(vpos + 1, resType, SplitString, CompareMethod.Text)
-            If vpos > 0 Then
-                verStr = Mid(resType, (vpos + 1))
+        spacePos = InStr(1, resType, SplitString, CompareMethod.Text)
+        If spacePos > 0 Then
+            spacePos = InStr(spacePos + 1, resType, SplitString, CompareMethod.Text)
+            If spacePos > 0 Then
+                verStr = Mid(resType, (spacePos + 1))
             End If
         End If
 

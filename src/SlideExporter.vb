@@ -126,38 +126,37 @@ Friend Class SlideExporter
         On Error Resume Next
         Err.Clear()
         ' If files were still open shut down the ppt application
-        Dim build1 As String
+        Dim buildNo As String
         Dim lenString As Short
-        Dim prompt1 As String
-        Dim which As Short
-        Dim thePath As String = savepath
+        Dim warningMsg As String
+        Dim spacePos As Short
 
         filename = MainModule.filename
         Dim inPPTStr As String = MainModule.pptStr
-        Dim version As String
+        Dim quality As String
         maxWidth = MainModule.maxWidth
         maxHeight = MainModule.maxHeight
         ' Hard pixel caps for the exported image; build 6211 of version 12 lowers both below.
         absMaxWidth = 3072
         absMaxHeight = 2304
 
-        outfilename = thePath & "imagedat.tmp"
-        notesOutFilename = thePath & "notesdat.tmp"
-        version = "Smallest"
+        outfilename = savepath & "imagedat.tmp"
+        notesOutFilename = savepath & "notesdat.tmp"
+        quality = "Smallest"
 
         ' The text after the second space of pptStr is the quality keyword; e.g. "x y Quality"
         ' gives "Quality" and imagesIndex 2. With fewer than two spaces the default "Smallest"
         ' stays, and any other keyword leaves imagesIndex at its previous value.
-        which = InStr(1, inPPTStr, " ", CompareMethod.Text)
-        If which > 0 Then
-            which = InStr(which + 1, inPPTStr, " ", CompareMethod.Text)
-            If which > 0 Then
-                version = Mid$(inPPTStr, which + 1)
+        spacePos = InStr(1, inPPTStr, " ", CompareMethod.Text)
+        If spacePos > 0 Then
+            spacePos = InStr(spacePos + 1, inPPTStr, " ", CompareMethod.Text)
+            If spacePos > 0 Then
+                quality = Mid$(inPPTStr, spacePos + 1)
             End If
         End If
-        If version = "Smallest" Then 'smallest
+        If quality = "Smallest" Then 'smallest
             imagesIndex = 1
-        ElseIf version = "Quality" Then 'quality
+        ElseIf quality = "Quality" Then 'quality
             imagesIndex = 2
         End If
         PowerPointApp = New PowerPoint.Application
@@ -174,8 +173,8 @@ Friend Class SlideExporter
 
             ' The version text is turned into a whole number; e.g. "12.0" is numeric and
             ' converts to 12.
-            Dim verString As String = (PowerPointApp.Version)
-            build1 = PowerPointApp.Build
+            Dim verString As String = PowerPointApp.Version
+            buildNo = PowerPointApp.Build
             Dim build As Short = PowerPointApp.Build
             Dim ver As Short
             If IsNumeric(verString) Then
@@ -221,7 +220,7 @@ Friend Class SlideExporter
 
             'convert setting for the current ppt version.
             m_count = PowerPointApp.ActivePresentation.Slides.Count
-            Dim file2 As String = thePath & "temp.ppt"
+            Dim tempFile As String = savepath & "temp.ppt"
             scale = 1
             upscaleLimit = 4
             ' Both limits are replaced together, so the requested box takes the shape of the
@@ -231,9 +230,9 @@ Friend Class SlideExporter
                 maxWidth = absMaxWidth
                 maxHeight = absMaxHeight
             End If
-            Dim version1 As String = "Unknown"
+            Dim verName As String = "Unknown"
             ' Version 12 builds before 6211 start with scale 4, version 11 uses 2, and every
-            ' other version keeps 1; version1 only feeds the warning prompt.
+            ' other version keeps 1; verName only feeds the warning prompt.
             If ver = 12 Then
                 ' 2007 
                 If build < 6211 Then
@@ -251,24 +250,24 @@ Friend Class SlideExporter
                         End If
                     End If
                 End If
-                version1 = "2007 "
+                verName = "2007 "
             End If
             If ver = 11 Then
                 scale = 2
-                version1 = "2003 "
+                verName = "2003 "
             End If
             If ver = 10 Then
                 ' xp   do nothing;
-                version1 = "XP "
+                verName = "XP "
             End If
             If ver = 9 Then
-                version1 = "2000 "
+                verName = "2000 "
             End If
             If ver = 8 Then
-                version1 = "97 "
+                verName = "97 "
             End If
 
-            prompt1 = "Your Powerpoint " & version1 & "(" & verString & "." & build1 & _
+            warningMsg = "Your Powerpoint " & verName & "(" & verString & "." & buildNo & _
             ") may not adequately handle." & vbCrLf & _
             "XP Powerpoint presentations; if you continue it may crash." & vbCrLf & _
             "Please upgrade your Powerpoint application to (9.0.3821) or higher." & vbCrLf & _
@@ -281,7 +280,7 @@ Friend Class SlideExporter
                 ' Only version 9 below build 3821 gets the OK/Cancel warning; Cancel skips all
                 ' exporting but still reaches Quit through Exit1.
                 If (ver = 9) And (build < 3821) Then
-                    Select Case MsgBox(prompt1, MsgBoxStyle.OkCancel, "teldeFen! PowerPoint Converter Warning")
+                    Select Case MsgBox(warningMsg, MsgBoxStyle.OkCancel, "teldeFen! PowerPoint Converter Warning")
                         Case MsgBoxResult.Cancel
                             GoTo Exit1
                         Case MsgBoxResult.Ok
@@ -289,10 +288,10 @@ Friend Class SlideExporter
                     End Select
                 End If
                 label1Text = "Converting Presentation: " & filename & "  Please Wait..."
-                PowerPointApp.ActivePresentation.SaveCopyAs(file2, PowerPoint.PpSaveAsFileType.ppSaveAsPowerPoint7, MsoTriState.msoTriStateMixed)
+                PowerPointApp.ActivePresentation.SaveCopyAs(tempFile, PowerPoint.PpSaveAsFileType.ppSaveAsPowerPoint7, MsoTriState.msoTriStateMixed)
 
                 PowerPointApp.Presentations(1).Close()
-                PowerPointApp.Presentations.Open(file2, MsoTriState.msoFalse, MsoTriState.msoFalse, MsoTriState.msoTrue)
+                PowerPointApp.Presentations.Open(tempFile, MsoTriState.msoFalse, MsoTriState.msoFalse, MsoTriState.msoTrue)
                 m_count = PowerPointApp.ActivePresentation.Slides.Count
             End If
             label1Text = filename & " contains " & m_count & " slides. Please Wait..."
@@ -588,8 +587,7 @@ Exit0:
             If Len(title) = 0 Then
                 title = defTitle & slide.SlideNumber
             End If
-            ' -1 is msoTrue.
-            If slide.FollowMasterBackground = -1 Then
+            If slide.FollowMasterBackground = MsoTriState.msoTrue Then
                 bgflag = "T"
             Else
                 bgflag = "F"
