@@ -14,7 +14,7 @@ Partial Class Form1
 		If Disposing Then
 			Static mbInProcess As Boolean
 			If Not mbInProcess Then
-				Form_Terminate_Renamed()
+				Form_Terminate()
 				mbInProcess = True
 			End If
 			If Not components Is Nothing Then

@@ -4,7 +4,7 @@ Imports Microsoft.Office.Interop.PowerPoint
 Friend Class Form1
 	Inherits System.Windows.Forms.Form
 	
-	Private Sub Form_Terminate_Renamed()
+	Private Sub Form_Terminate()
 		Me.Close()
 	End Sub
 	

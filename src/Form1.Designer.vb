@@ -10,7 +10,7 @@
         Static vbDoneUnload As Boolean
         If Disposing Then
             If Not vbDoneUnload Then
-                Form_Terminate_Renamed()
+                Form_Terminate()
                 vbDoneUnload = True
             End If
             If Not components Is Nothing Then

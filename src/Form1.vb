@@ -7,10 +7,9 @@ Option Strict Off
 Option Explicit On
 Friend Class Form1
 	Inherits System.Windows.Forms.Form
-	Dim countGlobal As Object
 	
 	
-	Private Sub Form_Terminate_Renamed()
+	Private Sub Form_Terminate()
 		
 		
 		Me.Close()
@@ -42,9 +41,7 @@ Friend Class Form1
 	End Sub
 	Private Sub cancelLoad()
 		_converter.cancelProcess = True
-		Dim FileSystemObject As System.IO.FileStream
-		FileSystemObject = System.IO.File.Create(savepath & "\canceled.tmp")
-		FileSystemObject.Close()
+		System.IO.File.Create(savepath & "\canceled.tmp").Close()
 	End Sub
 	Private Sub TimerForm_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerForm.Tick
 		If _converter.setProgressBounds Then

@@ -617,7 +617,6 @@ l1:
         Dim i As Integer
         Dim shape As PowerPoint.Shape
         Dim slide As PowerPoint.Slide
-        Dim enc As Encoding = System.Text.Encoding.Unicode
 
 
         For i = 1 To m_count And continueProcess
@@ -629,16 +628,15 @@ l1:
                     If shape.TextFrame.HasText Then
                         Dim textPara As PowerPoint.TextRange
                         For Each textPara In shape.TextFrame.TextRange.Paragraphs()
-                            Dim numst As Integer = textPara.Length
                             Dim instText As String = textPara.Text
-                            If instText Is Nothing = False Then
+                            If instText IsNot Nothing Then
                                 line = line & instText & vbCrLf
                             End If
                         Next textPara
                     End If
                 End If
             Next shape
-            If line Is Nothing = False Then
+            If line IsNot Nothing Then
                 Dim path As String
                 path = savepath & "slide" & i & ".txt"
                 ' The file is UTF-8 without a byte order mark, and its first line is the
