@@ -430,9 +430,6 @@ exitRoutine:
     ''' 3, the result is "[3]a" CRLF "[3]b". CR alone is used only when there is no CRLF.
     ''' </summary>
     Public Function parseNotes(ByVal notes As String, ByVal num As Integer) As String
-        Dim outstr As String
-
-        ' E1 method
         Dim tstr As String
         If notes.Contains(vbCrLf) Then
             tstr = Replace(notes, vbCrLf, vbCrLf & "[" & num & "]")
@@ -441,8 +438,7 @@ exitRoutine:
         End If
 
         'add slidenumber in square brackets.
-        outstr = "[" & num & "]" & tstr
-        Return outstr
+        Return "[" & num & "]" & tstr
 
     End Function
 
